@@ -115,9 +115,10 @@ Public Class frmMAIN
         Dim arrTemp() As String
 
         Try
-            ' A string with no backslash is returned whole; a trailing backslash yields an empty
-            ' name.
-            arrTemp = strFullPathPlusFileName.Split(New Char() {"\"c})
+            ' The path is split on "\" and on the system's directory separator (the same on
+            ' Windows). A string with neither is returned whole; a trailing separator yields an
+            ' empty name.
+            arrTemp = strFullPathPlusFileName.Split(New Char() {"\"c, Path.DirectorySeparatorChar})
             Return arrTemp(arrTemp.GetUpperBound(0))
         Catch ex As System.Exception
             MessageBox.Show(ex.Message & vbCrLf & vbCrLf & "[" & ex.Source & "/" & ex.TargetSite.Name & "]", _
