@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports MS.WindowsAPICodePack.Internal
 
 ''' <summary>One test a job of ../shared/JOBS.md, through frmMAIN's own handlers.</summary>
