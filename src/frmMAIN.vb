@@ -206,17 +206,18 @@ Public Class frmMAIN
 
                 For Each folder In folders
                     stack.Push(folder)
-
-                    ' Cancellation is noticed only while subfolders are being pushed. Exit Do
-                    ' leaves the rest of the stack unscanned, and listFILECOL keeps what was found
-                    ' so far.
-                    If bwDIRS.CancellationPending Then
-                        e.Cancel = True
-                        btnSTART.Enabled = True
-                        btnSTART.Text = "&Start"
-                        Exit Do
-                    End If
                 Next
+
+                ' Cancellation is noticed after each folder is scanned. Exit Do leaves the rest of
+                ' the stack unscanned, and listFILECOL keeps what was found so far.
+                If bwDIRS.CancellationPending Then
+                    e.Cancel = True
+                    Me.Invoke(Sub()
+                                  btnSTART.Enabled = True
+                                  btnSTART.Text = "&Start"
+                              End Sub)
+                    Exit Do
+                End If
             Loop
         Catch ex As System.Exception
             ' An exception here, such as a folder that cannot be read, ends the scan. Because it
@@ -379,8 +380,9 @@ Public Class frmMAIN
         End If
     End Sub
     Private Sub bwDIRS_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwDIRS.RunWorkerCompleted
-        ' A cancelled folder scan skips file checking entirely.
-        If e.Cancelled Then
+        ' A cancelled folder scan skips file checking entirely, also when Cancel was pressed
+        ' after the scan's last check.
+        If e.Cancelled Or bwDIRS.CancellationPending Then
             Me.Cursor = Cursors.Default
             btnSTART.Enabled = True
             btnSTART.Text = "&Start"
@@ -476,9 +478,9 @@ Public Class frmMAIN
 
         Try
             For fileIndex = 0 To listFILECOL.Count - 1
-                ' Only checked files marked CORRUPT are touched; possibly corrupt and
-                ' password-protected files always stay in place.
-                If listFILECOL(fileIndex).bREED And listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
+                ' Only checked files marked CORRUPT and not yet moved or deleted are touched;
+                ' possibly corrupt and password-protected files always stay in place.
+                If listFILECOL(fileIndex).bREED And listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT And listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
                     If MOVEFILES Then
                         ' All files go flat into moveDir under their own name. Two files with the
                         ' same name from different subfolders collide, and File.Move throws when
@@ -599,6 +601,7 @@ Public Class frmMAIN
 
             bwDIRS.WorkerReportsProgress = True
             bwDIRS.WorkerSupportsCancellation = True
+            bwFILES.WorkerSupportsCancellation = True
 
             ' The folder scan's completion handler starts the file check, so one click runs both
             ' stages in order.
@@ -617,6 +620,7 @@ Public Class frmMAIN
     End Sub
     Private Sub btnDELETE_Click(sender As Object, e As System.EventArgs) Handles btnDELETE.Click
         Me.Cursor = Cursors.WaitCursor
+        MOVEFILES = False
         bwPROCFILES.RunWorkerAsync()
     End Sub
     Private Sub btnMOVE_Click(sender As Object, e As System.EventArgs) Handles btnMOVE.Click

@@ -75,6 +75,13 @@ Public Class FormTests
             File.WriteAllBytes(Path.Combine(folder, $"big{i}.pdf"), slow)
         Next
         Using form = OpenForm(folder)
+            ' Cancel while the first folder scan runs: nothing is checked.
+            form.btnSTART.PerformClick()
+            form.btnSTART.PerformClick()
+            WaitUntil(Function() Idle(form))
+            Assert.True(form.btnSTART.Enabled)
+            Assert.Empty(form.lstFILES.Items)
+
             form.btnSTART.PerformClick()
             WaitUntil(Function() form.bwFILES.IsBusy)
             form.btnSTART.PerformClick()
@@ -131,6 +138,25 @@ Public Class FormTests
             Assert.True(File.Exists(Path.Combine(folder, "good.pdf")))
             Assert.Equal("DELETED", Rows(form)("text.pdf"))
             Assert.Equal("DELETED", Rows(form)("nopages.pdf"))
+        End Using
+
+        ' A Move that stopped at a name already in the target leaves the rest to Delete.
+        Dim target = NewFolder()
+        File.WriteAllText(Path.Combine(target, "text.pdf"), "")
+        File.WriteAllText(Path.Combine(target, "nopages.pdf"), "")
+        folder = MakeTree()
+        File.WriteAllText(Path.Combine(folder, "first.pdf"), "moved before the clash")
+        Using form = OpenForm(folder)
+            Search(form)
+            Settings.MoveFolder = target
+            AcceptDialog(AddressOf form.btnMOVE.PerformClick)
+            Assert.Equal("frmMAIN.bwPROCFILES_DoWork", AcceptDialog(Sub() WaitUntil(Function() Idle(form))))
+            form.btnDELETE.PerformClick()
+            WaitUntil(Function() Idle(form))
+            Assert.Equal("MOVED", Rows(form)("first.pdf"))
+            Assert.Equal("DELETED", Rows(form)("text.pdf"))
+            Assert.Equal("DELETED", Rows(form)("nopages.pdf"))
+            Assert.Equal(3, Directory.GetFiles(target).Length)
         End Using
     End Sub
 
