@@ -1,9 +1,9 @@
 Imports MS.WindowsAPICodePack.Internal
 
-''' <summary>One test a job of ../shared/JOBS.md, through frmMAIN's own handlers.</summary>
+''' <summary>Drives frmMAIN through its own handlers, the way a user does.</summary>
 Public Class FormTests
     <Fact>
-    Public Sub Job1_TheWindowOpensWithStartMoveAndDeleteDisabled()
+    Public Sub TheWindowOpensWithStartMoveAndDeleteDisabled()
         Settings.WindowLocation = New Point(-1, -1)
         Using form = OpenForm("")
             Assert.Equal("Recursive finder of corrupted PDF files", form.Text)
@@ -16,7 +16,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job2_TheWindowComesBackWhereItWasClosed()
+    Public Sub TheWindowComesBackWhereItWasClosed()
         Dim folder = NewFolder()
         Settings.WindowLocation = New Point(40, 50)
         Settings.WindowSize = New Size(700, 420)
@@ -34,7 +34,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job3_TheBrowseButtonChoosesTheFolderToSearch()
+    Public Sub TheBrowseButtonChoosesTheFolderToSearch()
         Dim folder = MakeTree()
         Using form = OpenForm("")
             ' The dialog opens on the saved folder; OK takes it.
@@ -48,7 +48,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job4_StartChecksEveryPdfBelowTheFolder()
+    Public Sub StartChecksEveryPdfBelowTheFolder()
         Dim folder = MakeTree()
         Using form = OpenForm(folder)
             Dim reading As New List(Of String)
@@ -62,13 +62,13 @@ Public Class FormTests
             Assert.Equal("5 files processed. 2 files are corrupt.", form.ssSTATUS.Text)
             Assert.True(form.btnMOVE.Enabled)
             Assert.True(form.btnDELETE.Enabled)
-            ' Job 11: off Windows the taskbar calls are skipped.
+            ' Off Windows the taskbar calls are skipped.
             Assert.False(CoreHelpers.RunningOnWin7)
         End Using
     End Sub
 
     <Fact>
-    Public Sub Job5_StartAgainCancelsTheSearch()
+    Public Sub StartAgainCancelsTheSearch()
         Dim folder = NewFolder()
         Dim slow = GoodPdf(3000)
         For i = 1 To 20
@@ -93,7 +93,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job6_AHeaderClickSortsByThatColumnAndASecondClickReverses()
+    Public Sub AHeaderClickSortsByThatColumnAndASecondClickReverses()
         Using form = OpenForm("")
             For Each name In {"b.pdf", "c.pdf", "a.pdf"}
                 form.lstFILES.Items.Add(New ListViewItem({"OK", name, "1"}))
@@ -109,7 +109,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job7_MovePutsTheCorruptFilesInTheChosenFolder()
+    Public Sub MovePutsTheCorruptFilesInTheChosenFolder()
         Dim target = NewFolder()
         Using form = OpenForm(MakeTree())
             Search(form)
@@ -127,7 +127,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job8_DeleteRemovesTheCorruptFiles()
+    Public Sub DeleteRemovesTheCorruptFiles()
         Dim folder = MakeTree()
         Using form = OpenForm(folder)
             Search(form)
@@ -161,7 +161,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job9_ADoubleClickOpensTheRowsFile()
+    Public Sub ADoubleClickOpensTheRowsFile()
         Dim folder = NewFolder()
         Dim opened = Path.Combine(folder, "opened")
         Dim file = ExecutableScript(folder, "open.sh", $"touch '{opened}'")
@@ -175,7 +175,7 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub Job10_TheLinksHandTheirAddressesOn()
+    Public Sub TheLinksHandTheirAddressesOn()
         ' Mono hands no web address to a browser: Process.Start fails, and each link reports that in
         ' the program's error box instead of ending the program.
         Using form = OpenForm("")
