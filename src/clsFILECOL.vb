@@ -16,13 +16,13 @@ Public Class clsFILECOL
     End Enum
 
     Public sFILE As String
-    Public bREED As Boolean
+    Public bREAD As Boolean
     Public IsFireCorrupt As eCORRUPTCODE
     Public fSTATUS As eSTATUS
 
     Public Sub New(ByVal file As String, ByVal read As Boolean, ByVal code As eCORRUPTCODE, ByVal status As eSTATUS)
         sFILE = file
-        bREED = read
+        bREAD = read
         IsFireCorrupt = code
         fSTATUS = status
     End Sub

@@ -241,9 +241,9 @@ Public Class frmMAIN
                     CORRUPTCOUNT += 1
                 End If
 
-                ' bREED marks a file as checked. Only checked files are listed afterwards, so a
+                ' bREAD marks a file as checked. Only checked files are listed afterwards, so a
                 ' cancelled run shows just the files read before the stop.
-                listFILECOL(fileIndex).bREED = True
+                listFILECOL(fileIndex).bREAD = True
 
                 ' Cancellation takes effect only after the current file is fully checked and
                 ' counted.
@@ -287,7 +287,7 @@ Public Class frmMAIN
 
         Try
             For fileIndex = 0 To listFILECOL.Count - 1
-                If listFILECOL(fileIndex).bREED Then
+                If listFILECOL(fileIndex).bREAD Then
                     If listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
                         curRec = New ListViewItem(New [String]("CORRUPT".ToArray))
                         curRec.ForeColor = Color.Red
@@ -480,7 +480,7 @@ Public Class frmMAIN
             For fileIndex = 0 To listFILECOL.Count - 1
                 ' Only checked files marked CORRUPT and not yet moved or deleted are touched;
                 ' possibly corrupt and password-protected files always stay in place.
-                If listFILECOL(fileIndex).bREED And listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT And listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
+                If listFILECOL(fileIndex).bREAD And listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT And listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
                     If MOVEFILES Then
                         ' All files go flat into moveDir under their own name. Two files with the
                         ' same name from different subfolders collide, and File.Move throws when
@@ -509,7 +509,7 @@ Public Class frmMAIN
             lstFILES.Items.Clear()
 
             For fileIndex = 0 To listFILECOL.Count - 1
-                If listFILECOL(fileIndex).bREED Then
+                If listFILECOL(fileIndex).bREAD Then
                     curRec = New ListViewItem(New [String]("".ToArray))
 
                     ' A file that was moved or deleted shows its action instead of its check
