@@ -17,13 +17,13 @@ Public Class clsFILECOL
 
     Public sFILE As String
     Public bREAD As Boolean
-    Public IsFireCorrupt As eCORRUPTCODE
+    Public IsFileCorrupt As eCORRUPTCODE
     Public fSTATUS As eSTATUS
 
     Public Sub New(ByVal file As String, ByVal read As Boolean, ByVal code As eCORRUPTCODE, ByVal status As eSTATUS)
         sFILE = file
         bREAD = read
-        IsFireCorrupt = code
+        IsFileCorrupt = code
         fSTATUS = status
     End Sub
 End Class

@@ -235,9 +235,9 @@ Public Class frmMAIN
                 ' The file index, not a percentage, is passed as ProgressPercentage. It is
                 ' reported before the check, so the status bar names the file now being read.
                 bwFILES.ReportProgress(fileIndex)
-                listFILECOL(fileIndex).IsFireCorrupt = IsPDFCorrupt(listFILECOL(fileIndex).sFILE)
+                listFILECOL(fileIndex).IsFileCorrupt = IsPDFCorrupt(listFILECOL(fileIndex).sFILE)
 
-                If listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
+                If listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
                     CORRUPTCOUNT += 1
                 End If
 
@@ -288,20 +288,20 @@ Public Class frmMAIN
         Try
             For fileIndex = 0 To listFILECOL.Count - 1
                 If listFILECOL(fileIndex).bREAD Then
-                    If listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
+                    If listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
                         curRec = New ListViewItem(New [String]("CORRUPT".ToArray))
                         curRec.ForeColor = Color.Red
                         iCORRUPT += 1
-                    ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.NOT_FOUND Then
+                    ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.NOT_FOUND Then
                         curRec = New ListViewItem(New [String]("NOT FOUND".ToArray))
                         curRec.ForeColor = Color.Red
-                    ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.PWD_PROTECTED Then
+                    ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.PWD_PROTECTED Then
                         curRec = New ListViewItem(New [String]("PASSWORD".ToArray))
                         curRec.ForeColor = Color.Fuchsia
-                    ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.UNKNOWN Then
+                    ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.UNKNOWN Then
                         curRec = New ListViewItem(New [String]("UNKNOWN".ToArray))
                         curRec.ForeColor = Color.Red
-                    ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP Then
+                    ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP Then
                         curRec = New ListViewItem(New [String]("MAY BE CORRUPT".ToArray))
                         curRec.ForeColor = Color.Gold
                     Else
@@ -480,7 +480,7 @@ Public Class frmMAIN
             For fileIndex = 0 To listFILECOL.Count - 1
                 ' Only checked files marked CORRUPT and not yet moved or deleted are touched;
                 ' possibly corrupt and password-protected files always stay in place.
-                If listFILECOL(fileIndex).bREAD And listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT And listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
+                If listFILECOL(fileIndex).bREAD And listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT And listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
                     If MOVEFILES Then
                         ' All files go flat into moveDir under their own name. Two files with the
                         ' same name from different subfolders collide, and File.Move throws when
@@ -515,19 +515,19 @@ Public Class frmMAIN
                     ' A file that was moved or deleted shows its action instead of its check
                     ' result.
                     If listFILECOL(fileIndex).fSTATUS = clsFILECOL.eSTATUS.NOACTION Then
-                        If listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
+                        If listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
                             curRec.Text = "CORRUPT"
                             curRec.ForeColor = Color.Red
-                        ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.NOT_FOUND Then
+                        ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.NOT_FOUND Then
                             curRec.Text = "NOT FOUND"
                             curRec.ForeColor = Color.Red
-                        ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.PWD_PROTECTED Then
+                        ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.PWD_PROTECTED Then
                             curRec.Text = "PASSWORD"
                             curRec.ForeColor = Color.Fuchsia
-                        ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.UNKNOWN Then
+                        ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.UNKNOWN Then
                             curRec.Text = "UNKNOWN"
                             curRec.ForeColor = Color.Red
-                        ElseIf listFILECOL(fileIndex).IsFireCorrupt = clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP Then
+                        ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP Then
                             curRec.Text = "MAY BE CORRUPT"
                             curRec.ForeColor = Color.Gold
                         Else
