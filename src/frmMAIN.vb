@@ -143,7 +143,7 @@ Public Class frmMAIN
     End Function
     Public Function IsPDFCorrupt(ByVal strSource As String) As clsFILECOL.eCORRUPTCODE
         Dim r As it.PdfReader
-        Dim FileIsHealthy As Boolean
+        Dim IsKnownError As Boolean
 
         Try
             If File.Exists(strSource) Then
@@ -163,14 +163,14 @@ Public Class frmMAIN
             ' strings are recognised, so any other failure, or reworded text, ends as
             ' POSSIBLY_CORRUP. The password test comes first so a protected file is never listed
             ' as corrupt.
-            FileIsHealthy = (ex.Source = "itextsharp" And ex.Message = "Bad user password")
-            If FileIsHealthy Then Return clsFILECOL.eCORRUPTCODE.PWD_PROTECTED
+            IsKnownError = (ex.Source = "itextsharp" And ex.Message = "Bad user password")
+            If IsKnownError Then Return clsFILECOL.eCORRUPTCODE.PWD_PROTECTED
 
-            FileIsHealthy = (ex.Source = "itextsharp" And ex.Message = "PDF header signature not found.")
-            If FileIsHealthy Then Return clsFILECOL.eCORRUPTCODE.CORRUPT
+            IsKnownError = (ex.Source = "itextsharp" And ex.Message = "PDF header signature not found.")
+            If IsKnownError Then Return clsFILECOL.eCORRUPTCODE.CORRUPT
 
-            FileIsHealthy = (ex.Source = "itextsharp" And ex.Message = "The document has no page root (meaning: it's an invalid PDF).")
-            If FileIsHealthy Then Return clsFILECOL.eCORRUPTCODE.CORRUPT
+            IsKnownError = (ex.Source = "itextsharp" And ex.Message = "The document has no page root (meaning: it's an invalid PDF).")
+            If IsKnownError Then Return clsFILECOL.eCORRUPTCODE.CORRUPT
 
             Return clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP
         End Try
