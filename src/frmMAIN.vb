@@ -260,7 +260,7 @@ Public Class frmMAIN
         Try
             ' This turns the index back into a percentage of the 100 maximum set in Load. For
             ' example, index 0 of 4 files gives 25, and index 199 of 200 gives 100.
-            pbProgress.Value = CInt((CDbl(e.ProgressPercentage + 1) / CDbl(listFILECOL.Count)) * 100)
+            pbProgress.Value = CInt(((e.ProgressPercentage + 1) / listFILECOL.Count) * 100)
 
             If MS.WindowsAPICodePack.Internal.CoreHelpers.RunningOnWin7 Then
                 ' The taskbar gets the raw index against the count, so it runs one file behind the
@@ -289,23 +289,23 @@ Public Class frmMAIN
             For fileIndex = 0 To listFILECOL.Count - 1
                 If listFILECOL(fileIndex).bREAD Then
                     If listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.CORRUPT Then
-                        curRec = New ListViewItem(New [String]("CORRUPT".ToArray))
+                        curRec = New ListViewItem("CORRUPT")
                         curRec.ForeColor = Color.Red
                         iCORRUPT += 1
                     ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.NOT_FOUND Then
-                        curRec = New ListViewItem(New [String]("NOT FOUND".ToArray))
+                        curRec = New ListViewItem("NOT FOUND")
                         curRec.ForeColor = Color.Red
                     ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.PWD_PROTECTED Then
-                        curRec = New ListViewItem(New [String]("PASSWORD".ToArray))
+                        curRec = New ListViewItem("PASSWORD")
                         curRec.ForeColor = Color.Fuchsia
                     ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.UNKNOWN Then
-                        curRec = New ListViewItem(New [String]("UNKNOWN".ToArray))
+                        curRec = New ListViewItem("UNKNOWN")
                         curRec.ForeColor = Color.Red
                     ElseIf listFILECOL(fileIndex).IsFileCorrupt = clsFILECOL.eCORRUPTCODE.POSSIBLY_CORRUP Then
-                        curRec = New ListViewItem(New [String]("MAY BE CORRUPT".ToArray))
+                        curRec = New ListViewItem("MAY BE CORRUPT")
                         curRec.ForeColor = Color.Gold
                     Else
-                        curRec = New ListViewItem(New [String]("OK".ToArray))
+                        curRec = New ListViewItem("OK")
                     End If
 
                     curRec.SubItems.Add(listFILECOL(fileIndex).sFILE)
@@ -510,7 +510,7 @@ Public Class frmMAIN
 
             For fileIndex = 0 To listFILECOL.Count - 1
                 If listFILECOL(fileIndex).bREAD Then
-                    curRec = New ListViewItem(New [String]("".ToArray))
+                    curRec = New ListViewItem("")
 
                     ' A file that was moved or deleted shows its action instead of its check
                     ' result.
