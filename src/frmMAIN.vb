@@ -381,8 +381,9 @@ Public Class frmMAIN
     End Sub
     Private Sub bwDIRS_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwDIRS.RunWorkerCompleted
         ' A cancelled folder scan skips file checking entirely, also when Cancel was pressed
-        ' after the scan's last check.
-        If e.Cancelled Or bwDIRS.CancellationPending Then
+        ' after the scan's last check. The worker clears CancellationPending before this
+        ' handler runs, so the button's "Cancelling..." text tells that case.
+        If e.Cancelled Or btnSTART.Text = "Cancelling..." Then
             Me.Cursor = Cursors.Default
             btnSTART.Enabled = True
             btnSTART.Text = "&Start"

@@ -75,8 +75,10 @@ Public Class FormTests
             File.WriteAllBytes(Path.Combine(folder, $"big{i}.pdf"), slow)
         Next
         Using form = OpenForm(folder)
-            ' Cancel while the first folder scan runs: nothing is checked.
+            ' Cancel after the first folder scan ends but before the window hears of it: nothing
+            ' is checked.
             form.btnSTART.PerformClick()
+            Threading.Thread.Sleep(200)
             form.btnSTART.PerformClick()
             WaitUntil(Function() Idle(form))
             Assert.True(form.btnSTART.Enabled)
